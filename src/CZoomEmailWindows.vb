@@ -111,6 +111,13 @@ Public Class CZoomEmailWindows
     End Function
 
     Private Sub EnsureDefaultSettings()
+        ' Stores each default that the module reads, where no value is stored yet.
+        Dim defaults(,) As Object = {{"AlwaysZoom", True}, {"ZoomPercentage", 150}, {"InspectorZoomPercentage", 150}, {"TimerDelayExplorer", 100}, {"TimerDelayInspector", 100}}
+        For i As Integer = 0 To defaults.GetUpperBound(0)
+            If GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, defaults(i, 0), "") = "" Then
+                SaveSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, defaults(i, 0), defaults(i, 1))
+            End If
+        Next
     End Sub
 
 
@@ -327,6 +334,16 @@ err:
 
     End Function
 
+    Private Sub ZoomViewer(wordDoc As Word.Document, ByVal percentage As Integer, Optional ByVal ResetZoom As Boolean = False)
+        ' A reset puts the document back to 100 percent instead of the setting.
+        If ResetZoom Then percentage = 100
+        wordDoc.Windows(1).View.Zoom.Percentage = percentage
+    End Sub
+
+    Private Function ZoomViewerGetZoom(wordDoc As Word.Document) As Integer
+        Return wordDoc.Windows(1).View.Zoom.Percentage
+    End Function
+
     Private Function YSInspectorActivate(ByVal inspector As Outlook.Inspector) As Integer Implements ElnetoInterfaceEngine.IModuleAPI.YSInspectorActivate
     End Function
 
@@ -399,7 +416,7 @@ err:
 
     End Sub
 
-    Private Sub m_olExplorer_SelectionChange()
+    Private Sub m_olExplorer_SelectionChange() Handles m_olExplorer.SelectionChange
 
         Dim lastLineNumber As Integer = 2
 
