@@ -194,15 +194,15 @@ Public Class CZoomEmailWindows
 
     Private Sub ZoomInspector(olInsp As Outlook.Inspector, Optional ByVal ResetZoom As Boolean = False)
         On Error GoTo err
-        Dim m_pop As Integer
+        Dim zoomPercentage As Integer
         Dim wordDoc As Word.Document
         ' The inspector uses its own percentage setting, separate from the reading pane's
         ' ZoomPercentage. Both default to 150.
-        m_pop = CLng(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "InspectorZoomPercentage", "150"))
+        zoomPercentage = CLng(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "InspectorZoomPercentage", "150"))
         wordDoc = olInsp.WordEditor
 
-        WriteToLog("ZoomInspector", "Zooming the inspector to " & m_pop)
-        Call ZoomViewer(wordDoc, m_pop, ResetZoom)
+        WriteToLog("ZoomInspector", "Zooming the inspector to " & zoomPercentage)
+        Call ZoomViewer(wordDoc, zoomPercentage, ResetZoom)
         wordDoc = Nothing
 
         Exit Sub
@@ -212,7 +212,7 @@ err:
 
     Private Sub ZoomExplorer(olExplorer As Outlook.Explorer, Optional ResetZoom As Boolean = False)
         On Error GoTo err
-        Dim m_pop As Integer
+        Dim zoomPercentage As Integer
         Dim wordDoc As Word.Document
         Dim olApp As Outlook.Application
         olApp = m_engine.olApp
@@ -246,10 +246,10 @@ err:
                     olSel = Nothing
                     olExp = Nothing
                 Else
-                    m_pop = CLng(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "ZoomPercentage", "150"))
+                    zoomPercentage = CLng(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "ZoomPercentage", "150"))
 
-                    WriteToLog("ZoomExplorer", "Zooming the explorer to " & m_pop)
-                    Call ZoomViewer(wordDoc, m_pop, ResetZoom)
+                    WriteToLog("ZoomExplorer", "Zooming the explorer to " & zoomPercentage)
+                    Call ZoomViewer(wordDoc, zoomPercentage, ResetZoom)
 
                 End If
 
@@ -274,7 +274,7 @@ err:
         ' Breadcrumb values that the error message reports in place of a line number.
         Dim lastLineNumber As Integer = 2
         On Error GoTo err
-        Dim m_pop As Integer
+        Dim zoomPercentage As Integer
         Dim wordDoc As Word.Document
         Dim olApp As Outlook.Application
         olApp = m_engine.olApp
@@ -314,7 +314,7 @@ err:
                     lastLineNumber = 16
                     ' This value is not used by the Return below. The comparison against the
                     ' setting happens in the check timer.
-                    m_pop = CLng(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "ZoomPercentage", "150"))
+                    zoomPercentage = CLng(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "ZoomPercentage", "150"))
                     WriteToLog("ZoomExplorerGetZoom", "Get Zooming explorer settings")
                     Return ZoomViewerGetZoom(wordDoc)
                 End If
