@@ -226,13 +226,13 @@ err:
             ' Only mail and post folders have a reading pane document to zoom. Other folder types
             ' are logged and skipped.
             If olFolder.DefaultItemType = OlItemType.olMailItem Or olFolder.DefaultItemType = OlItemType.olPostItem Then
-                Dim svr As Redemption.SafeExplorer
-                svr = CreateObject("SSOutlook.SSSafeExplorer")
+                Dim safeExplorer As Redemption.SafeExplorer
+                safeExplorer = CreateObject("SSOutlook.SSSafeExplorer")
                 ' The reading pane is taken from the active explorer, while the folder check above
                 ' uses the explorer passed in.
-                svr.Item = olApp.ActiveExplorer
+                safeExplorer.Item = olApp.ActiveExplorer
                 Dim rp As Redemption.ReadingPane
-                rp = svr.ReadingPane
+                rp = safeExplorer.ReadingPane
                 wordDoc = rp.WordEditor
                 If wordDoc Is Nothing Then
                     WriteToLog("ZoomExplorer", "WordDoc is nothing")
@@ -255,7 +255,7 @@ err:
 
                 wordDoc = Nothing
                 rp = Nothing
-                svr = Nothing
+                safeExplorer = Nothing
             Else
                 WriteToLog("ZoomExplorer", "Error occurred: olFolder.DefaultItemType: " & olFolder.DefaultItemType.ToString & " - needs to be a MailItem or PostItems folder")
             End If
@@ -289,11 +289,11 @@ err:
             olFolder = olExplorer.CurrentFolder
             lastLineNumber = 8
             If olFolder.DefaultItemType = OlItemType.olMailItem Or olFolder.DefaultItemType = OlItemType.olPostItem Then
-                Dim svr As Redemption.SafeExplorer
-                svr = CreateObject("SSOutlook.SSSafeExplorer")
-                svr.Item = olApp.ActiveExplorer
+                Dim safeExplorer As Redemption.SafeExplorer
+                safeExplorer = CreateObject("SSOutlook.SSSafeExplorer")
+                safeExplorer.Item = olApp.ActiveExplorer
                 Dim rp As Redemption.ReadingPane
-                rp = svr.ReadingPane
+                rp = safeExplorer.ReadingPane
                 wordDoc = rp.WordEditor
                 lastLineNumber = 10
                 If wordDoc Is Nothing Then
@@ -321,7 +321,7 @@ err:
 
                 wordDoc = Nothing
                 rp = Nothing
-                svr = Nothing
+                safeExplorer = Nothing
             End If
             olFolder = Nothing
 
@@ -446,13 +446,13 @@ err:
                         Dim olApp As Outlook.Application
                         olApp = m_engine.olApp
 
-                        Dim svr As Redemption.SafeExplorer
-                        svr = CreateObject("SSOutlook.SSSafeExplorer")
+                        Dim safeExplorer As Redemption.SafeExplorer
+                        safeExplorer = CreateObject("SSOutlook.SSSafeExplorer")
                         lastLineNumber = 10
-                        svr.Item = olApp.ActiveExplorer
+                        safeExplorer.Item = olApp.ActiveExplorer
                         lastLineNumber = 12
                         Dim rp As Redemption.ReadingPane
-                        rp = svr.ReadingPane
+                        rp = safeExplorer.ReadingPane
                         m_doc = Nothing
                         lastLineNumber = 14
                         m_doc = rp.WordEditor
@@ -466,7 +466,7 @@ err:
                             ' messages run and then asks once more. A second failure is only
                             ' logged.
                             System.Windows.Forms.Application.DoEvents()
-                            rp = svr.ReadingPane
+                            rp = safeExplorer.ReadingPane
                             lastLineNumber = 18
                             m_doc = rp.WordEditor
                             If m_doc Is Nothing Then
@@ -482,7 +482,7 @@ err:
                         End If
                         Call SetTimer(False)
                         rp = Nothing
-                        svr = Nothing
+                        safeExplorer = Nothing
                         olApp = Nothing
                     End If
                 End If
