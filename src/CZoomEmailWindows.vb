@@ -39,7 +39,7 @@ Public Class CZoomEmailWindows
 
     Private m_engine As ElnetoInterfaceEngine.IEngineAPI
 
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
         m_engine = Nothing
     End Sub
 
