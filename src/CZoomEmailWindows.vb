@@ -86,7 +86,7 @@ Public Class CZoomEmailWindows
         Exit Function
 
         errLabel:
-        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "ZoomEmailWindows.Startup")
+        CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ZoomEmailWindows.Startup")
         Err.Clear()
         Exit Function
 
@@ -494,7 +494,7 @@ err:
         Exit Sub
 
         errLabel:
-        CYSUtil.YSUtil_MsgBox("Error occurred at line " & lastLineNumber & ".  Reason: " & Err.Description, 0, "ZoomEmailWindows.SelectionChange(1)")
+        CYSUtil.YSUtil_MsgBox("Error occurred at line " & lastLineNumber & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ZoomEmailWindows.SelectionChange(1)")
         Exit Sub
 
     End Sub

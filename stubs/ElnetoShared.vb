@@ -14,7 +14,7 @@ Namespace ElnetoShared
         ''' <summary>
         ''' The stand-in host is a console program, so the message goes to standard error.
         ''' </summary>
-        Public Shared Sub YSUtil_MsgBox(ByVal prompt As String, Optional ByVal buttons As MsgBoxStyle = 0, Optional ByVal title As String = "")
+        Public Shared Sub YSUtil_MsgBox(ByVal prompt As String, Optional ByVal buttons As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional ByVal title As String = "")
             Console.Error.WriteLine(title & ": " & prompt)
         End Sub
 
