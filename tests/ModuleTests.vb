@@ -21,9 +21,8 @@ Public Class ModuleTests
 
     Private Function StartModule(Optional ByVal version As String = "16.0") As IModuleAPI
         m_olApp = New Application(version)
-        Dim engine As Object = New CEngine(m_olApp)
         Dim zoomModule As IModuleAPI = CreateObject("CZoomEmailWindows_NET.CZoomEmailWindows")
-        zoomModule.YSStartup(engine)
+        zoomModule.YSStartup(New CEngine(m_olApp))
         Return zoomModule
     End Function
 

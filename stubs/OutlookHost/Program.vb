@@ -6,10 +6,9 @@ Module Program
 
     Sub Main(ByVal args As String())
         Dim olApp As New Application(If(args.Length > 0, args(0), "16.0"))
-        Dim engine As Object = New CEngine(olApp)
         Dim zoomModule As IModuleAPI = CreateObject("CZoomEmailWindows_NET.CZoomEmailWindows")
         Console.WriteLine("Module {0}: {1} ({2}), user '{3}', version {4}", zoomModule.Key, zoomModule.FriendlyName, zoomModule.RegistryName, zoomModule.User, zoomModule.Version)
-        zoomModule.YSStartup(engine)
+        zoomModule.YSStartup(New CEngine(olApp))
 
         Dim line As String = Console.ReadLine()
         Do While line IsNot Nothing
@@ -27,8 +26,7 @@ Module Program
                     zoomModule.YSInspectorClose(olApp.ActiveInspector)
                     olApp.ActiveInspector = Nothing
                 Case "click"
-                    Dim buttonId As Integer = CInt(words(1))
-                    zoomModule.YSButtonAction(buttonId, False)
+                    zoomModule.YSButtonAction(CInt(words(1)), False)
                 Case "set"
                     SaveSetting(CYSUtil.YSUtil_GetAppTitle(), zoomModule.RegistryName, words(1), words(2))
             End Select
